@@ -136,6 +136,24 @@ Module MOD_USB
     Public Device_Connected As Integer
     Public MeasMode As MEASUREMENT_MODES
 
+    Public Enum PROBE_AKTUELL
+        PROBE_AKTUELL_REFLEKTION = MEASUREMENT_MODES.MODE_D
+        PROBE_AKTUELL_TRANSMISSION = MEASUREMENT_MODES.MODE_T
+    End Enum
+
+    Public s_Serien_Nr As String
+    Public b_HardwareVersion As Byte
+    Public i_Firmware, i_Firmware_HB, i_Firmware_LB As Integer
+    Public i_Receive_Flg As Integer
+    Public MpuFlashSize As Integer = 512
+    Public Act_Mode, Act_Color, Act_Meastype As Integer
+    Public Act_Density(3) As Double
+    Public Act_DensityGraph(30) As Double
+    Public Act_Remission(30) As Double
+    Public Act_Lab(2) As Double
+    Public Act_AD(7) As Integer
+    Public Act_AD_AllChannel(20) As Integer
+
 
 
     ''' <summary>
@@ -812,6 +830,51 @@ Module MOD_USB
         value = 0
         ret = USB_SD_SERVICE_REQ(request_type, req_dir, value, 0)
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
+    End Function
+
+    ''' <summary>
+    ''' Shows the sample read into Act_Density (request &amp;H6000) as the row of lstvDExportTest and
+    ''' types it into the active application with the chosen separators. With the Advanced tab
+    ''' shown, remission and Lab are read and shown as well.
+    ''' </summary>
+    Sub DIS_USB_DATA()
+        Dim i As Integer
+        Dim s_Werte(3) As String
+        Dim s_Keys As String
+
+        For i = 0 To 3
+            s_Werte(i) = FORMAT_WERT(Act_Density(i))
+        Next
+        frmMain.lstvDExportTest.Items.Clear()
+        frmMain.lstvDExportTest.Items.Add(New ListViewItem(s_Werte))
+
+        s_Keys = String.Join("{TAB}", s_Werte)
+        If frmMain.m_cboMeasurementSep.SelectedItem.ToString() = "Next column" Then
+            s_Keys = s_Keys & "{TAB}"
+        Else
+            s_Keys = s_Keys & "{ENTER}"
+        End If
+        SendKeys.Send(s_Keys)
+
+        If frmMain.tabDensService.TabPages.Contains(frmMain.tabAdvanced) Then
+            If USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_REMISSION, 1, 0, 0) = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
+                For i = 0 To 30
+                    frmMain.graDExportTest.Series(0).Points(i).YValues(0) = Act_Remission(i)
+                Next
+                frmMain.graDExportTest.Invalidate()
+            End If
+            If USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_Lab, 1, 0, 0) = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
+                frmMain.lstLabValues.Items.Clear()
+                frmMain.lstLabValues.Items.Add(New ListViewItem(New String() {FORMAT_WERT(Act_Lab(0)), FORMAT_WERT(Act_Lab(1)), FORMAT_WERT(Act_Lab(2))}))
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Two decimals with the separator chosen in m_cboDecimalSep, whatever the machine's culture.
+    ''' </summary>
+    Private Function FORMAT_WERT(ByVal wert As Double) As String
+        Return wert.ToString("0.00", System.Globalization.CultureInfo.InvariantCulture).Replace(".", frmMain.m_cboDecimalSep.SelectedItem.ToString())
     End Function
 
 End Module
