@@ -36,6 +36,7 @@ Public Class FirmwareTests
         Return file
     End Function
 
+    ''' <summary>A flash block as it is sent: &amp;HFF but for the data at offset.</summary>
     Private Shared Function Block(ByVal length As Integer, ByVal offset As Integer, ParamArray data() As Byte) As Byte()
         Dim bytes() As Byte = Enumerable.Repeat(CByte(&HFF), length).ToArray()
         data.CopyTo(bytes, offset)
