@@ -96,7 +96,7 @@ Module MOD_FIRMWARE_UPDATE
         Block_Start(13) = &HFFFE0000UI
         Block_End(13) = &HFFFE3FFFUI
 
-        Block_Start(14) = &HFFFEC000UI
+        Block_Start(14) = &HFFFDC000UI
         Block_End(14) = &HFFFDFFFFUI
 
         Block_Start(15) = &HFFFD8000UI

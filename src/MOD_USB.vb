@@ -431,7 +431,7 @@ Module MOD_USB
                                 Next
                             ElseIf UBound(USB_Byte_Buffer) >= 5 Then
                                 If Act_Mode = PROBE_AKTUELL.PROBE_AKTUELL_TRANSMISSION Or Act_Mode = PROBE_AKTUELL.PROBE_AKTUELL_REFLEKTION Then
-                                    Dim d As Double = BitConverter.ToSingle(USB_Byte_Buffer, i * 4 + 4)
+                                    Dim d As Double = BitConverter.ToSingle(USB_Byte_Buffer, i * 4 + 2)
                                     For i = 0 To 3
                                         If i = Act_Color Then
                                             Act_Density(i) = d
@@ -687,12 +687,14 @@ Module MOD_USB
             End Select
             Return error_ret
         Catch ex As Exception
-            ' After an exception the function returns the default value of USBIOCOM_ERR_CODES.
+            ' After an exception the function returns USBIO_ERR_FAILED, so callers do not take the
+            ' reply as read.
             MessageBox.Show(ex.Message, "Error USB_SD_SERVICE_REQ!", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             'Fehlerbehandlung aufrufen
             frmMain.USBDevice.DeviceRequestTimeout = 3000
             frmMain.Cursor = Cursors.Default
+            Return USBIOCOM_ERR_CODES.USBIO_ERR_FAILED
         End Try
     End Function
 

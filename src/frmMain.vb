@@ -97,6 +97,11 @@ Friend Class frmMain
 
 
 	Private Sub USBDevice_PnPRemoveNotification(ByVal Obj As Object) Handles USBDevice.PnPRemoveNotification
+        ' Like the add notification, it can arrive off the UI thread.
+        If InvokeRequired Then
+            Invoke(New PnPUSBDelegate(AddressOf USBDevice_PnPRemoveNotification), Obj)
+            Exit Sub
+        End If
         Device_Connected = 1
         clearDisplay()
         sbStatus.Items("stConnectionStatus").Text = "DENS Not connected"
@@ -118,7 +123,7 @@ Friend Class frmMain
         i_size = 64
         USBPipe_EP2_INT_IN.ReadData(i_msg, i_size, ActualComplete)
 
-        For i = 0 To CInt(i_size / 2)
+        For i = 0 To CInt(i_size / 2) - 1
             ' Each word is two bytes with the low byte first. For example, bytes &H00 and &H60
             ' give &H6000, the only id handled below.
             u_test = CInt(i_msg.GetValue(i * 2)) + CInt(i_msg.GetValue(i * 2 + 1)) * 256

@@ -1,3 +1,5 @@
+Imports System.Threading
+
 Public Class DeviceTests
 
     Private Const Colorimetric As String = "2000: 42 34 30 34 30 33 31 00 00 00 00 00"
@@ -35,6 +37,29 @@ Public Class DeviceTests
                      Assert.Equal("", form.txtDeviceType.Text)
                      Assert.False(form.cmdFirmwareUpdate.Enabled)
                      Assert.False(form.m_grpBeep.Enabled)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UnplugNotifiedFromTheDriversThreadUpdatesTheWindowOnItsOwnThread()
+        WriteDevice()
+        WithForm(Sub(form)
+                     ' A driver made where there is no SynchronizationContext raises its
+                     ' notifications from its own thread, as the USB driver does.
+                     Const Guid As String = "{AA2DC37B-7CA8-42cb-8470-C37162A5B0E1}"
+                     Dim status As Integer
+                     form.USBDevice.DisablePnPNotification(Guid, status)
+                     Dim context As SynchronizationContext = SynchronizationContext.Current
+                     SynchronizationContext.SetSynchronizationContext(Nothing)
+                     form.USBDevice = New USBIOCOMLib.USBIOInterface3()
+                     SynchronizationContext.SetSynchronizationContext(context)
+                     form.USBDevice.EnablePnPNotification(Guid, status)
+                     Dim statusThreads As New List(Of Integer)
+                     AddHandler form.stConnectionStatus.TextChanged, Sub() statusThreads.Add(Thread.CurrentThread.ManagedThreadId)
+                     File.Delete(DeviceFile)
+                     Assert.True(WaitFor(Function() form.stConnectionStatus.Text = "DENS Not connected"))
+                     Assert.Equal({Thread.CurrentThread.ManagedThreadId}, statusThreads)
+                     Assert.Equal("", form.txtSerialNo.Text)
                  End Sub)
     End Sub
 

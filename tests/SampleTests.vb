@@ -32,7 +32,7 @@ Public Class SampleTests
                      TakeSample("00 00 " & SingleBytes(1, 2, 3, 4))
                      Assert.Equal({1.0, 2.0, 3.0, 4.0}, Act_Density)
                      ' A short reply in transmission mode puts its one density at Act_Color.
-                     TakeSample("02 01 00 00 " & SingleBytes(1.5))
+                     TakeSample("02 01 " & SingleBytes(1.5))
                      Assert.Equal({0, 1.5, 0, 0}, Act_Density)
                      ' A short reply in another mode puts it in K.
                      TakeSample("01 00 " & SingleBytes(0.75))

@@ -14,6 +14,7 @@ Namespace USBIOCOMLib
         USBIO_ERR_STALL_PID = 4
         USBIO_ERR_DEVICE_NOT_FOUND = 1000
         USBIO_ERR_NOT_CONFIGURED = 1001
+        USBIO_ERR_FAILED = 1002
     End Enum
 
     Public Class USBIOInterface3
