@@ -115,7 +115,7 @@ Friend Class frmMain
         Dim ActualComplete As USBIOCOMLib.USBIOCOM_ERR_CODES
         Dim i_msg As Array = Array.CreateInstance(GetType(Byte), 64)
         Dim i_size As Integer
-        Dim u_test As Integer
+        Dim u_id As Integer
         Dim i As Integer
 
         ' Any read or conversion error jumps to the end of the handler without a message.
@@ -126,8 +126,8 @@ Friend Class frmMain
         For i = 0 To CInt(i_size / 2) - 1
             ' Each word is two bytes with the low byte first. For example, bytes &H00 and &H60
             ' give &H6000, the only id handled below.
-            u_test = CInt(i_msg.GetValue(i * 2)) + CInt(i_msg.GetValue(i * 2 + 1)) * 256
-            Call Invoke_USBPipe_EP2_INT_IN_ReadComplete(ActualComplete, u_test)
+            u_id = CInt(i_msg.GetValue(i * 2)) + CInt(i_msg.GetValue(i * 2 + 1)) * 256
+            Call Invoke_USBPipe_EP2_INT_IN_ReadComplete(ActualComplete, u_id)
             If ActualComplete <> USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                 Exit Sub
             End If
@@ -148,7 +148,7 @@ NOMOREDATE:
         Dim params() As Object = {status, id}
 
 		If (tabDensService.InvokeRequired) Then
-            tabDensService.Invoke(New testDelegate(AddressOf Invoke_USBPipe_EP2_INT_IN_ReadComplete), params(0), params(1))
+            tabDensService.Invoke(New ReadCompleteDelegate(AddressOf Invoke_USBPipe_EP2_INT_IN_ReadComplete), params(0), params(1))
             Exit Sub
         End If
 
@@ -164,7 +164,7 @@ NOMOREDATE:
         End Select
 
     End Sub
-    Private Delegate Sub testDelegate(ByRef status As USBIOCOM_ERR_CODES, ByVal id As Integer)
+    Private Delegate Sub ReadCompleteDelegate(ByRef status As USBIOCOM_ERR_CODES, ByVal id As Integer)
 
 #End Region
 
@@ -254,7 +254,7 @@ NOMOREDATE:
         Dim ui_ID As Integer
         Dim ui_Length As Integer
         Dim ui_Return As Integer
-        Dim supresswriteprotected_flag As Boolean
+        Dim isFile As Boolean
 
 
         ' The button stays disabled while the update runs and is re-enabled on every path except
@@ -282,7 +282,7 @@ NOMOREDATE:
             sbProgressbar.Visible = True
 
             ' Plain .hex files are converted with the flag True; .tsd archives turn it False.
-            supresswriteprotected_flag = True
+            isFile = True
             ' Datei ist ZIP-File
             If Path.GetExtension(sFirmwareFile) = ".tsd" Then
                 ' Hardware version 2 reads a different entry from the archive.
@@ -292,11 +292,11 @@ NOMOREDATE:
                     sFirmwareFile = GetUpdateFileString(sFirmwareFile, "Dens.hex")
                 End If
 
-                supresswriteprotected_flag = False
+                isFile = False
             End If
 
             ' Konverieren
-			If CONVERT_HEX_BIN(sFirmwareFile, supresswriteprotected_flag) = 0 Then
+			If CONVERT_HEX_BIN(sFirmwareFile, isFile) = 0 Then
 
 				' File in Flash speichern
 				Try
