@@ -407,7 +407,7 @@ failed_conv:
         ' The fourth argument marks the phase in order: 0 block count, 1 block header, 2 data
         ' chunk, 3 status read, 4 finalise. The buffer is resized before each one, to 1, 19, 64, 2
         ' and 1 bytes.
-        Error_Code = USB_SD_SERVICE_REQ(5376, 0, 0, 0)
+        Error_Code = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWAREUPDATE, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 0)
 
         If Error_Status = USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then ' Data OUT 
             'ok
@@ -495,7 +495,7 @@ failed_conv:
                     USB_Byte_Buffer(17) = BitConverter.GetBytes(CRC)(1)
                     USB_Byte_Buffer(18) = BitConverter.GetBytes(CRC)(0) 'LSB
 
-                    Error_Code = USB_SD_SERVICE_REQ(5376, 0, 0, 1)
+                    Error_Code = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWAREUPDATE, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 1)
                     If Error_Status = USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then ' Data OUT 
                         'wenn kein fehler
                     Else
@@ -522,7 +522,7 @@ failed_conv:
                             If k = 63 Or j = (Block_End(l) - Flash_Start_Adr) Then
                                 k = 0
                                 'transfer - each time if the package is full or if the last block is reached
-                                Error_Code = USB_SD_SERVICE_REQ(5376, 0, 0, 2)
+                                Error_Code = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWAREUPDATE, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 2)
                                 If Error_Code = USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                                     If Error_Status = USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                                     Else
@@ -563,14 +563,14 @@ failed_conv:
         ReDim USB_Byte_Buffer(1)
         ' The buffer is read back after this request, and only a first byte of 1 lets the finalise
         ' request go out.
-        Error_Code = USB_SD_SERVICE_REQ(5376, 1, 0, 3)
+        Error_Code = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWAREUPDATE, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 3)
         If USB_Byte_Buffer(0) = 1 Then
             '-----------------------------------------------------------------------------
             'write the last block status value to the device to finalise the action
             '------------------------------------------------------------------------------
 
             ReDim USB_Byte_Buffer(0)
-            Error_Code = USB_SD_SERVICE_REQ(5376, 0, 0, 4)
+            Error_Code = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWAREUPDATE, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 4)
             If Error_Status = USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then ' Data OUT 
                 'ok
             Else

@@ -283,7 +283,7 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SERIENNUMMER
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         ' The serial number reply must be exactly 12 bytes. Any other length
                         ' leaves s_Serien_Nr and the text box as they were.
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) = 11 Then
@@ -313,12 +313,12 @@ Module MOD_USB
                         For i = UBound(a) + 1 To 11
                             USB_Byte_Buffer(i) = 0
                         Next
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 64, request_type, 0)
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0)
                     End If
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_DEVICE_TYPE
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         ' The device type reply must be exactly one byte.
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) = 0 Then
                             ' Only type bytes 0 and 1 are shown. Other values leave the text box
@@ -340,7 +340,7 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_HARDWARE_VERSION
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             b_HardwareVersion = USB_Byte_Buffer(0)
                             frmMain.txtHardwareVersion.Text = b_HardwareVersion
@@ -352,7 +352,7 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWARE_VERSION
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) >= 1 Then
                             Dim st As String
                             ' Byte 1 is the major and byte 0 the minor part, padded to two digits.
@@ -372,7 +372,7 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWARE_DATUM
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) >= 2 Then
                             Dim st As String
                             ' Bytes 0 and 1 are padded to two digits, and byte 2 is added to 2000
@@ -391,7 +391,7 @@ Module MOD_USB
                     ' the firmware version must be read first. Older firmware is taken as 512.
                     If i_Firmware >= 301 Then
                         If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                            error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0, True)
+                            error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0, True)
                             ' With ignore_stall a STALL shows no message and is reported as
                             ' success, leaving MpuFlashSize unchanged.
                             If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_STALL_PID Then
@@ -418,7 +418,7 @@ Module MOD_USB
                     End If
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_PROBE_AKTUELL
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             Act_Mode = USB_Byte_Buffer(0)
                             Act_Color = USB_Byte_Buffer(1)
@@ -453,7 +453,7 @@ Module MOD_USB
                     End If
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_DENSITY_GRAPH
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) > 60 Then
                             ' 31 signed 16-bit values at offsets 0 to 60, scaled by 1/10000. For
                             ' example, 12345 becomes 1.2345. The reply must be at least 62 bytes.
@@ -468,7 +468,7 @@ Module MOD_USB
                     End If
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_REMISSION
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             ' Same layout as the density graph but unsigned, so values run up to
                             ' 6.5535. A reply shorter than 62 bytes throws in BitConverter and
@@ -484,7 +484,7 @@ Module MOD_USB
                     End If
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_Lab
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             ' L, a and b as three Singles at offsets 0, 4 and 8.
                             For i = 0 To 2
@@ -498,7 +498,7 @@ Module MOD_USB
                     End If
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_AD_VALUE
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, Index)
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, Index)
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             ' Both layouts are decoded only when the reply is longer than 15
                             ' bytes.
@@ -534,13 +534,13 @@ Module MOD_USB
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device Then
                         ' The beep setting travels in the setup index. The payload is not set
                         ' here, so it holds the previous request's bytes.
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 64, request_type, Index)
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, Index)
                         If error_ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             'Nur Fehlerbehandlung nötig da writeonly
                             MsgBox("Error USBIOCOM_Dir_Host_to_Device USB_SERVICE_REQUEST_BEEP_ENABLE")
                         End If
                     Else 'GET Beep Enable
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, Index) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, Index) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) >= 0 Then
                             frmMain.rbBeepOff.Enabled = False
                             frmMain.rbBeepOn.Enabled = False
@@ -557,13 +557,13 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWAREUPDATE
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 64, request_type, Index)
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, Index)
                         If error_ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             'Nur Fehlerbehandlung nötig da writeonly
                             MsgBox("Error USBIOCOM_Dir_Host_to_Device USB_SERVICE_REQUEST_FIRMWAREUPDATE")
                         End If
                     Else
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, Index) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, Index) '011,2mS
                         If error_ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             MsgBox("Error USBIOCOM_Dir_Device_to_Host USB_SERVICE_REQUEST_FIRMWAREUPDATE")
 
@@ -577,7 +577,7 @@ Module MOD_USB
                         ' EEPROM initialisation is given 8000 ms instead of the default 3000 ms.
                         ' Afterwards the timeout returns to the 3000 ms set in USB_OPEN_DEVICE.
                         frmMain.USBDevice.DeviceRequestTimeout = 8000
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 64, request_type, 0)
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0)
                         If error_ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             'Nur Fehlerbehandlung nötig da writeonly
                             MsgBox("Error USBIOCOM_Dir_Host_to_Device USB_SERVICE_REQUEST_INIT_EEPROM")
@@ -589,13 +589,13 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_COUNTER
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) = 3 Then
                             Dim k As Integer
                             k = BitConverter.ToInt32(USB_Byte_Buffer, 0)
                         End If
                     Else
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 64, request_type, 0)
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0)
                         If error_ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             'Nur Fehlerbehandlung nötig da writeonly
                             MsgBox("Error USBIOCOM_Dir_Host_to_Device USB_SERVICE_REQUEST_COUNTER")
@@ -604,7 +604,7 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_MESSMODE
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         ' Only a one-byte reply updates MeasMode.
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And USB_Byte_Buffer.Length = 1 Then
                             MeasMode = USB_Byte_Buffer(0)
@@ -614,7 +614,7 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SLOPE_D
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         ' The reply must be exactly 16 bytes: four Singles for C, M, Y and K at
                         ' offsets 0, 4, 8 and 12.
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) = 15 Then
@@ -646,7 +646,7 @@ Module MOD_USB
                                 USB_Byte_Buffer(i + (ii * 4)) = b(i)
                             Next
                         Next
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             MsgBox("Error reset SLope", MsgBoxStyle.Critical)
                             Return error_ret
@@ -655,7 +655,7 @@ Module MOD_USB
 
                 Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SLOPE_T
                     If req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host Then
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         ' The T slope reply must be exactly one Single, four bytes.
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS And UBound(USB_Byte_Buffer) = 3 Then
                             Dim s As Single
@@ -674,7 +674,7 @@ Module MOD_USB
                         For i = 0 To 3
                             USB_Byte_Buffer(i) = b(i)
                         Next
-                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 64, request_type, 0) '011,2mS
+                        error_ret = USB_VENDOR_REQUEST(VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, SWITCHES_FLASH_VENDOR_REQUEST.USB_VENDOR_REQ_SD_SERVICE, request_type, 0) '011,2mS
                         If error_ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             MsgBox("Error reset SLope", MsgBoxStyle.Critical)
                             Return error_ret
@@ -859,13 +859,13 @@ Module MOD_USB
         SendKeys.Send(s_Keys)
 
         If frmMain.tabDensService.TabPages.Contains(frmMain.tabAdvanced) Then
-            If USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_REMISSION, 1, 0, 0) = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
+            If USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_REMISSION, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0) = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                 For i = 0 To 30
                     frmMain.graDExportTest.Series(0).Points(i).YValues(0) = Act_Remission(i)
                 Next
                 frmMain.graDExportTest.Invalidate()
             End If
-            If USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_Lab, 1, 0, 0) = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
+            If USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_Lab, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0) = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                 frmMain.lstLabValues.Items.Clear()
                 frmMain.lstLabValues.Items.Add(New ListViewItem(New String() {FORMAT_WERT(Act_Lab(0)), FORMAT_WERT(Act_Lab(1)), FORMAT_WERT(Act_Lab(2))}))
             End If

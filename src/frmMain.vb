@@ -102,7 +102,7 @@ Friend Class frmMain
             Invoke(New PnPUSBDelegate(AddressOf USBDevice_PnPRemoveNotification), Obj)
             Exit Sub
         End If
-        Device_Connected = 1
+        Device_Connected = USB_CONNECTION_STATUS.USB_Device_NOT_CONNECTED
         clearDisplay()
         sbStatus.Items("stConnectionStatus").Text = "DENS Not connected"
         USBDevice.CloseDevice()
@@ -113,14 +113,14 @@ Friend Class frmMain
 
     Private Sub USBPipe_EP2_INT_IN_ReadComplete(ByVal Obj As Object) Handles USBPipe_EP2_INT_IN.ReadComplete
         Dim ActualComplete As USBIOCOMLib.USBIOCOM_ERR_CODES
-        Dim i_msg As Array = Array.CreateInstance(GetType(Byte), 64)
+        Dim i_msg As Array = Array.CreateInstance(GetType(Byte), USB_BUFFER_SIZE_EP2_IN)
         Dim i_size As Integer
         Dim u_id As Integer
         Dim i As Integer
 
         ' Any read or conversion error jumps to the end of the handler without a message.
         On Error GoTo NOMOREDATE
-        i_size = 64
+        i_size = USB_BUFFER_SIZE_EP2_IN
         USBPipe_EP2_INT_IN.ReadData(i_msg, i_size, ActualComplete)
 
         For i = 0 To CInt(i_size / 2) - 1
@@ -136,7 +136,7 @@ Friend Class frmMain
 
         ' Keeps reading until a read returns zero bytes; the data read here is discarded.
         Do
-            i_size = 64
+            i_size = USB_BUFFER_SIZE_EP2_IN
             USBPipe_EP2_INT_IN.ReadData(i_msg, i_size, ActualComplete)
         Loop While i_size > 0
 
@@ -155,8 +155,8 @@ NOMOREDATE:
         ' Other ids are ignored. For &H6000 the id is sent back, and only on success does
         ' DIS_USB_DATA run and i_Receive_Flg get set.
         Select Case id
-            Case &H6000
-                status = USB_SD_SERVICE_REQ(&H6000, 1, 0, 0)
+            Case SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_PROBE_AKTUELL
+                status = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_PROBE_AKTUELL, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0)
                 If status = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                     DIS_USB_DATA()
                     i_Receive_Flg = 1
