@@ -30,7 +30,7 @@ Module MOD_FIRMWARE_UPDATE
         ' Changed: 15.12.2008
         '--------------------------------------------------------------------------------
 
-        Dim J As Object
+        Dim J As Integer
         Dim i As Integer
         Dim l As Integer
         Dim Ext_Segment As ULong
@@ -40,7 +40,6 @@ Module MOD_FIRMWARE_UPDATE
         Dim Record_Typ As Integer
         Dim temp_zeichen As String
         Dim HexIndex As Integer
-        Dim ProgressBarFirmware As New ProgressBar
         frmMain.sbProgressbar.Maximum = FLASH_BLOCK_ANZ
         frmMain.sbProgressbar.Value = 0
 
@@ -313,10 +312,8 @@ failed_conv:
     ''' in either mode.
     ''' </summary>
     Function getNextChar(ByRef isFile As Boolean, ByRef hexStr As String, ByRef hexIndex As Integer) As String
-        Dim char_TYPE_ As String
         If isFile Then
-            char_TYPE_ = InputString(1, 1)
-            Return char_TYPE_
+            Return InputString(1, 1)
         Else
             hexIndex += 1
 
@@ -361,7 +358,6 @@ failed_conv:
         ' Changed: 19.12.2008
         '--------------------------------------------------------------------------------
 
-        Dim i As Short
         Dim j As Long
         Dim k As Short
         Dim l As Long

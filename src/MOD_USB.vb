@@ -269,7 +269,6 @@ Module MOD_USB
     Function USB_SD_SERVICE_REQ(ByRef request_type As Integer, ByRef req_dir As Integer, ByRef value As Integer, ByVal Index As Integer) As USBIOCOM_ERR_CODES
         Dim error_ret As USBIOCOM_ERR_CODES
         Dim i, ii, l As Integer
-        Dim ar() As Integer = New Integer(21) {}
 
         Try
             ' These two states return an error code without showing a message box.
@@ -294,13 +293,11 @@ Module MOD_USB
                                 If USB_Byte_Buffer(i) < 32 Then USB_Byte_Buffer(i) = 32
                             Next
 
-                            Dim S As String = System.Text.Encoding.ASCII.GetString(USB_Byte_Buffer)
-                            s_Serien_Nr = Trim(S)
+                            s_Serien_Nr = Trim(System.Text.Encoding.ASCII.GetString(USB_Byte_Buffer))
                             frmMain.txtSerialNo.Text = s_Serien_Nr
                         End If
                     Else
 
-                        Dim ss As String = frmMain.txtSerialNo.Text
                         ' ASCII encoding turns non-ASCII characters into "?". An empty text sends
                         ' twelve zero bytes. More than twelve characters overrun the 12-byte
                         ' buffer and end in the Catch block's message with nothing sent.
@@ -431,7 +428,7 @@ Module MOD_USB
                                 Next
                             ElseIf UBound(USB_Byte_Buffer) >= 5 Then
                                 If Act_Mode = PROBE_AKTUELL.PROBE_AKTUELL_TRANSMISSION Or Act_Mode = PROBE_AKTUELL.PROBE_AKTUELL_REFLEKTION Then
-                                    Dim d As Double = BitConverter.ToSingle(USB_Byte_Buffer, i * 4 + 2)
+                                    Dim d As Double = BitConverter.ToSingle(USB_Byte_Buffer, 2)
                                     For i = 0 To 3
                                         If i = Act_Color Then
                                             Act_Density(i) = d
@@ -440,7 +437,7 @@ Module MOD_USB
                                         End If
                                     Next
                                 Else
-                                    Dim d As Double = BitConverter.ToSingle(USB_Byte_Buffer, i * 4 + 2)
+                                    Dim d As Double = BitConverter.ToSingle(USB_Byte_Buffer, 2)
                                     Act_Density(0) = 0
                                     Act_Density(1) = 0
                                     Act_Density(2) = 0
@@ -458,9 +455,7 @@ Module MOD_USB
                             ' 31 signed 16-bit values at offsets 0 to 60, scaled by 1/10000. For
                             ' example, 12345 becomes 1.2345. The reply must be at least 62 bytes.
                             For i = 0 To 30
-                                Dim graphValue As Short
-                                graphValue = BitConverter.ToInt16(USB_Byte_Buffer, i * 2)
-                                Act_DensityGraph(i) = graphValue / 10000
+                                Act_DensityGraph(i) = BitConverter.ToInt16(USB_Byte_Buffer, i * 2) / 10000
                             Next
                         End If
                     Else
@@ -474,9 +469,7 @@ Module MOD_USB
                             ' 6.5535. A reply shorter than 62 bytes throws in BitConverter and
                             ' ends in the Catch block.
                             For i = 0 To 30
-                                Dim iii As Integer
-                                iii = BitConverter.ToUInt16(USB_Byte_Buffer, i * 2)
-                                Act_Remission(i) = iii / 10000
+                                Act_Remission(i) = BitConverter.ToUInt16(USB_Byte_Buffer, i * 2) / 10000
                             Next i
                         End If
                     Else
@@ -488,9 +481,7 @@ Module MOD_USB
                         If error_ret = USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
                             ' L, a and b as three Singles at offsets 0, 4 and 8.
                             For i = 0 To 2
-                                Dim s As Single
-                                s = BitConverter.ToSingle(USB_Byte_Buffer, i * 4)
-                                Act_Lab(i) = s
+                                Act_Lab(i) = BitConverter.ToSingle(USB_Byte_Buffer, i * 4)
                             Next i
                         End If
                     Else
@@ -639,8 +630,7 @@ Module MOD_USB
                         ' The reset writes 1.0 into all four D slopes: 16 bytes in the same C, M,
                         ' Y, K order as the read above.
                         ReDim USB_Byte_Buffer(15)
-                        Dim ts As Single = 1.0F
-                        Dim b() As Byte = BitConverter.GetBytes(ts)
+                        Dim b() As Byte = BitConverter.GetBytes(1.0F)
                         For ii = 0 To 3
                             For i = 0 To 3
                                 USB_Byte_Buffer(i + (ii * 4)) = b(i)
@@ -669,8 +659,7 @@ Module MOD_USB
                     Else
                         ' The reset writes a single 1.0 as the T slope, four bytes.
                         ReDim USB_Byte_Buffer(3)
-                        Dim ts As Single = 1.0F
-                        Dim b() As Byte = BitConverter.GetBytes(ts)
+                        Dim b() As Byte = BitConverter.GetBytes(1.0F)
                         For i = 0 To 3
                             USB_Byte_Buffer(i) = b(i)
                         Next
@@ -777,9 +766,6 @@ Module MOD_USB
     ''' keep their previous values.
     ''' </summary>
     Function USB_GET_STATUS() As USBIOCOM_ERR_CODES
-        Dim request_type As Integer
-        Dim req_dir As Integer
-        Dim value As Integer
         Dim ret As USBIOCOM_ERR_CODES
         If Device_Connected = USB_CONNECTION_STATUS.USB_Device_NOT_INITIALIZED Then
             ' Returns the enum's default value without querying the device.
@@ -789,48 +775,25 @@ Module MOD_USB
             Return USBIOCOM_ERR_CODES.USBIO_ERR_DEVICE_NOT_FOUND
         End If
 
-        request_type = SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_DEVICE_TYPE
-        req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host
-        value = 0
-        ret = USB_SD_SERVICE_REQ(request_type, req_dir, value, 0) 'Device type
+        ret = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_DEVICE_TYPE, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0) 'Device type
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
 
-        ' The first argument is the request code. Here the variable named value carries it, and
-        ' request_type is only a zero placeholder.
-        value = SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWARE_VERSION ' Firmware
-        req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host
-        request_type = 0
-        ret = USB_SD_SERVICE_REQ(value, req_dir, request_type, 0)
+        ret = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWARE_VERSION, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0) ' Firmware
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
 
-        request_type = SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWARE_DATUM
-        req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host
-        value = 0
-        ret = USB_SD_SERVICE_REQ(request_type, req_dir, value, 0)
+        ret = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FIRMWARE_DATUM, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0)
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
 
-        value = SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_HARDWARE_VERSION
-        req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host
-        request_type = 0
-        ret = USB_SD_SERVICE_REQ(value, req_dir, request_type, 0)
+        ret = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_HARDWARE_VERSION, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0)
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
 
-        request_type = SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SERIENNUMMER
-        req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host
-        value = 0
-        ret = USB_SD_SERVICE_REQ(request_type, req_dir, value, 0) 'Seriennummer
+        ret = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SERIENNUMMER, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0) 'Seriennummer
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
 
-        value = SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_COUNTER
-        req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host
-        request_type = 0
-        ret = USB_SD_SERVICE_REQ(value, req_dir, request_type, 0) 'Messzähler lesen
+        ret = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_COUNTER, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0) 'Messzähler lesen
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
 
-        request_type = SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_BEEP_ENABLE
-        req_dir = VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host
-        value = 0
-        ret = USB_SD_SERVICE_REQ(request_type, req_dir, value, 0)
+        ret = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_BEEP_ENABLE, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0)
         If ret <> USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then Exit Function
     End Function
 

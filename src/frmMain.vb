@@ -62,12 +62,10 @@ Friend Class frmMain
     End Sub
 
     Private Sub USBDevice_PnPAddNotification(ByVal Obj As Object) Handles USBDevice.PnPAddNotification
-        Dim params(0) As Object
-        params(0) = Obj
         ' The notification can arrive off the UI thread, and this handler touches controls, so it
         ' re-enters itself through Invoke.
         If InvokeRequired Then
-            Invoke(New PnPUSBDelegate(AddressOf USBDevice_PnPAddNotification), params(0))
+            Invoke(New PnPUSBDelegate(AddressOf USBDevice_PnPAddNotification), Obj)
             Exit Sub
         End If
 
@@ -145,10 +143,8 @@ NOMOREDATE:
     End Sub
 
     Public Sub Invoke_USBPipe_EP2_INT_IN_ReadComplete(ByRef status As USBIOCOM_ERR_CODES, ByVal id As Integer)
-        Dim params() As Object = {status, id}
-
 		If (tabDensService.InvokeRequired) Then
-            tabDensService.Invoke(New ReadCompleteDelegate(AddressOf Invoke_USBPipe_EP2_INT_IN_ReadComplete), params(0), params(1))
+            tabDensService.Invoke(New ReadCompleteDelegate(AddressOf Invoke_USBPipe_EP2_INT_IN_ReadComplete), status, id)
             Exit Sub
         End If
 
@@ -222,25 +218,14 @@ NOMOREDATE:
     ''' </summary>
     Private Sub readSlopeFromDevice()
         Dim s_Status As USBIOCOMLib.USBIOCOM_ERR_CODES
-        Dim ui_ID As Integer
-        Dim ui_Length As Integer
-        Dim ui_Return As Integer
 
-        ui_ID = &H5100
-        ui_Length = 1
-        ui_Return = 0
-        s_Status = USB_SD_SERVICE_REQ(ui_ID, ui_Length, ui_Return, 0)
+        s_Status = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SLOPE_D, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0)
 
         If Error_Status <> USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
             MsgBox("Error reading slope values", MsgBoxStyle.Critical)
         End If
 
-        ' The variables swap roles here, but the call still passes id &H5101, length 1 and return
-        ' 0, the same layout as the first request.
-        ui_Return = &H5101
-        ui_Length = 1
-        ui_ID = 0
-        s_Status = USB_SD_SERVICE_REQ(ui_Return, ui_Length, ui_ID, 0)
+        s_Status = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SLOPE_T, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0)
 
         If Error_Status <> USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
             MsgBox("Error reading slope values", MsgBoxStyle.Critical)
@@ -251,9 +236,6 @@ NOMOREDATE:
     Private Sub cmdFirmwareUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFirmwareUpdate.Click
         Dim sFirmwareFile As String
         Dim s_Return As USBIOCOMLib.USBIOCOM_ERR_CODES
-        Dim ui_ID As Integer
-        Dim ui_Length As Integer
-        Dim ui_Return As Integer
         Dim isFile As Boolean
 
 
@@ -263,10 +245,7 @@ NOMOREDATE:
         cdl_DIALOGOpen.Filter = "Dens Firmware File|*.tsd; *.hex"
 
         ' Request &H2006 is sent before MpuFlashSize is tested.
-        ui_ID = &H2006
-        ui_Length = 1
-        ui_Return = 0
-        s_Return = USB_SD_SERVICE_REQ(ui_ID, ui_Length, ui_Return, 0)
+        s_Return = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_FLASH_SIZE, VENDOR_REQ_DIR.USBIOCOM_Dir_Device_to_Host, 0, 0)
 
 
         ' At 128 the button stays disabled until a PnP add notification enables it again.
@@ -379,25 +358,15 @@ NOMOREDATE:
         If MessageBox.Show("Are you sure?", "Reset slope values", MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes Then Exit Sub
 
         Dim s_Status As USBIOCOMLib.USBIOCOM_ERR_CODES
-        Dim ui_ID As Integer
-        Dim ui_Length As Integer
-        Dim ui_Return As Integer
 
-        ui_ID = &H5100
-        ui_Return = 0
-        ui_Length = 0
-        ' The reset sends length 0, where the read sends length 1; afterwards the slopes are read
-        ' again.
-        s_Status = USB_SD_SERVICE_REQ(ui_ID, ui_Return, ui_Length, 0)
+        ' After the reset the slopes are read again.
+        s_Status = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SLOPE_D, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 0)
 
         If s_Status <> USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
             MsgBox("Error Reset D Slope-Values", MsgBoxStyle.Critical)
         End If
 
-        ui_ID = &H5101
-        ui_Return = 0
-        ui_Length = 0
-        s_Status = USB_SD_SERVICE_REQ(ui_ID, ui_Return, ui_Length, 0)
+        s_Status = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_SLOPE_T, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 0)
 
         If s_Status <> USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
             MsgBox("Error Reset T Slope-Values", MsgBoxStyle.Critical)
@@ -411,14 +380,8 @@ NOMOREDATE:
     ''' </summary>
     Private Sub rbBeepOn_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles rbBeepOn.CheckedChanged
         Dim s_Status As USBIOCOMLib.USBIOCOM_ERR_CODES
-        Dim ui_ID As Integer
-        Dim ui_Length As Integer
-        Dim ui_Return As Integer
 
-        ui_ID = &H4000
-        ui_Length = 0
-        ui_Return = 0
-        s_Status = USB_SD_SERVICE_REQ(ui_ID, ui_Length, ui_Return, 1)
+        s_Status = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_BEEP_ENABLE, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 1)
 
         If s_Status <> USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
             MsgBox("Error Sending Beep On", MsgBoxStyle.Critical)
@@ -427,14 +390,8 @@ NOMOREDATE:
 
     Private Sub rbBeepOff_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles rbBeepOff.CheckedChanged
         Dim s_Status As USBIOCOMLib.USBIOCOM_ERR_CODES
-        Dim ui_ID As Integer
-        Dim ui_Length As Integer
-        Dim ui_Return As Integer
 
-        ui_ID = &H4000
-        ui_Length = 0
-        ui_Return = 0
-        s_Status = USB_SD_SERVICE_REQ(ui_ID, ui_Length, ui_Return, 0)
+        s_Status = USB_SD_SERVICE_REQ(SWITCHES_USB_SERVICE_REQUEST.USB_SERVICE_REQUEST_BEEP_ENABLE, VENDOR_REQ_DIR.USBIOCOM_Dir_Host_to_Device, 0, 0)
 
         If s_Status <> USBIOCOMLib.USBIOCOM_ERR_CODES.USBIO_ERR_SUCCESS Then
             MsgBox("Error Sending Beep Off", MsgBoxStyle.Critical)
