@@ -587,7 +587,7 @@ failed_conv:
 
         Dim Bit As Byte = 0
         Dim I, J, D, CRC1, Length As UInteger
-        Dim edbModel As UInteger = &H4C11DB7 'CRC Modell
+        Dim Polynomial As UInteger = &H4C11DB7 'CRC Modell
 
         CRC1 = 0
 
@@ -618,7 +618,7 @@ failed_conv:
                     Bit <<= 1 ' data_byte = data_byte << 1; /*To enter next bit of 8-bit data into CRC register*/
                     If (D) Then
                         ' /* if the  value of of CRC register bit 32 is not equal to the first bit 
-                        CRC1 = CRC1 Xor edbModel 'of data , then CRC=CRC(xor)generator
+                        CRC1 = CRC1 Xor Polynomial 'of data , then CRC=CRC(xor)generator
                     End If
                 Next
 
@@ -640,7 +640,7 @@ failed_conv:
 
                 'crc=crc<<1;  /* shiftout the CRC register*/
                 If (D) Then
-                    CRC1 = CRC1 Xor edbModel ' crc = crc ^ CCITT32;    /* Set the next data bit in CRC */
+                    CRC1 = CRC1 Xor Polynomial ' crc = crc ^ CCITT32;    /* Set the next data bit in CRC */
                 End If
 
             Next
